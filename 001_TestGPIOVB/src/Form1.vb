@@ -261,9 +261,9 @@ Public Class Form1
 
         Dim outputBuf(4) As Byte
 
-        ' The port is set once outside the loop; each pass changes only pinNumber, taken from the
-        ' same inputNumbers table Form1_Load used.
-        cfgBuf.portNumber = GPIO_PORT.PORT_F
+        ' The port is set once outside the loop; each pass changes only pinNumber. Port N and the
+        ' pins from the inputNumbers table are the ones Form1_Load configured as inputs.
+        cfgBuf.portNumber = GPIO_PORT.PORT_N
         For i As Integer = 0 To 3
             Dim cfgOutputBuf As GPIO_GET_PIN_OUTPUT_VALUE
 
