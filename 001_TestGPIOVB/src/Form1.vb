@@ -86,8 +86,8 @@ Public Class Form1
     ''' LED state.
     ''' </summary>
     Dim ledValues(4) As Byte
-    Dim ledInputNumber(4) As Byte
-    Dim ledInputPort(4) As GPIO_PORT
+    Dim ledPinNumbers(4) As Byte
+    Dim ledPorts(4) As GPIO_PORT
     Dim inputNumbers(4) As Integer
     Dim checkStates(4) As Integer
 
@@ -172,25 +172,25 @@ Public Class Form1
         ' Timer1_Tick both write into this block, so it must exist before they run.
         bytePtr = Marshal.AllocHGlobal(16)
 
-        ledInputPort(0) = GPIO_PORT.PORT_K
-        ledInputNumber(0) = 4
-        ledInputPort(1) = GPIO_PORT.PORT_K
-        ledInputNumber(1) = 5
-        ledInputPort(2) = GPIO_PORT.PORT_K
-        ledInputNumber(2) = 6
-        ledInputPort(3) = GPIO_PORT.PORT_K
-        ledInputNumber(3) = 7
+        ledPorts(0) = GPIO_PORT.PORT_K
+        ledPinNumbers(0) = 4
+        ledPorts(1) = GPIO_PORT.PORT_K
+        ledPinNumbers(1) = 5
+        ledPorts(2) = GPIO_PORT.PORT_K
+        ledPinNumbers(2) = 6
+        ledPorts(3) = GPIO_PORT.PORT_K
+        ledPinNumbers(3) = 7
 
         'config led buttons as output
         For i As Integer = 0 To 3
             setPinConfigurationBuf.pinConfiguration = GPIO_PIN_CONFIGURATION.OUTPUT
             setPinConfigurationBuf.pinValue = GPIO_PIN_VALUE.LOW ' not really necessary
-            setPinConfigurationBuf.portNumber = ledInputPort(i)
+            setPinConfigurationBuf.portNumber = ledPorts(i)
             ' Starting every LED at 0 keeps ledValues in line with the LOW level just configured,
             ' so the first click on each button sends HIGH.
             ledValues(i) = 0
 
-            setPinConfigurationBuf.pinNumber = ledInputNumber(i)
+            setPinConfigurationBuf.pinNumber = ledPinNumbers(i)
             ' The struct is copied into the shared block before each call because DeviceIoControl
             ' takes the request as a pointer; fDeleteOld is False because the struct holds no
             ' references to release.
@@ -245,8 +245,8 @@ Public Class Form1
             setPortValueBuf.pinValue = GPIO_PIN_VALUE.HIGH
         End If
 
-        setPortValueBuf.portNumber = ledInputPort(ledNumber)
-        setPortValueBuf.pinNumber = ledInputNumber(ledNumber)
+        setPortValueBuf.portNumber = ledPorts(ledNumber)
+        setPortValueBuf.pinNumber = ledPinNumbers(ledNumber)
         Marshal.StructureToPtr(setPortValueBuf, bytePtr, False)
         ' 12 is the size of GPIO_SET_PIN_OUTPUT_VALUE; the last four bytes left in the 16-byte
         ' block from earlier requests are not sent.
@@ -257,27 +257,27 @@ Public Class Form1
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         Dim returned As Integer = 1
-        Dim cfgBuf As GPIO_GET_PIN_OUTPUT_VALUE
+        Dim getPinValueBuf As GPIO_GET_PIN_OUTPUT_VALUE
 
         Dim outputBuf(4) As Byte
 
         ' The port is set once outside the loop; each pass changes only pinNumber. Port N and the
         ' pins from the inputNumbers table are the ones Form1_Load configured as inputs.
-        cfgBuf.portNumber = GPIO_PORT.PORT_N
+        getPinValueBuf.portNumber = GPIO_PORT.PORT_N
         For i As Integer = 0 To 3
-            Dim cfgOutputBuf As GPIO_GET_PIN_OUTPUT_VALUE
+            Dim pinValueBuf As GPIO_GET_PIN_OUTPUT_VALUE
 
-            cfgBuf.pinNumber = inputNumbers(i)
-            Marshal.StructureToPtr(cfgBuf, bytePtr, False)
+            getPinValueBuf.pinNumber = inputNumbers(i)
+            Marshal.StructureToPtr(getPinValueBuf, bytePtr, False)
 
             DeviceIoControl(_gpioFile, IOCTL_GPIO_GET_PIN_INPUT_VALUE, bytePtr, 12, outputBuf, 0, returned, IntPtr.Zero)
             ' The pin level is read back from the unmanaged block that carried the request, not
             ' from outputBuf, which was given a size of 0.
-            cfgOutputBuf = CType(Marshal.PtrToStructure(bytePtr, _
+            pinValueBuf = CType(Marshal.PtrToStructure(bytePtr, _
                GetType(GPIO_GET_PIN_OUTPUT_VALUE)), GPIO_GET_PIN_OUTPUT_VALUE)
 
             ' Any value other than HIGH counts as 0, so the matching check box is cleared.
-            If (cfgOutputBuf.pinValue = GPIO_PIN_VALUE.HIGH) Then
+            If (pinValueBuf.pinValue = GPIO_PIN_VALUE.HIGH) Then
                 checkStates(i) = 1
             Else
                 checkStates(i) = 0
