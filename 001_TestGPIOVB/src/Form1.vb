@@ -232,7 +232,6 @@ Public Class Form1
 
         Dim returned As Integer = 1
         Dim setPortValueBuf As GPIO_SET_PIN_OUTPUT_VALUE
-        Dim inputBuf(13) As Byte
         Dim outputBuf(4) As Byte
 
         ' Flips the stored level first and then sends the new one, so ledValues and the pin change
